@@ -312,7 +312,7 @@ Public Class ClientManagerSettings
     Me.__BasePath = propsItem.GetParam(KEY_BASEPATH)
     Me.__LoginPwd = DecryptParamValue("", M_GetSetting("Login", String.Empty))
 
-    Me.__CheckSaveDef = M_GetSetting("CheckSaveDef", False)
+    Me.__CheckSaveDef = M_GetSetting("CheckSaveDEF", False)
     Me.__CheckProxy = M_GetSetting("CheckProxy", False)
     Me.__CheckPasswd = M_GetSetting("CheckPasswd", False)
 
@@ -330,6 +330,9 @@ Public Class ClientManagerSettings
 
   Private Function DecryptParamValue(ByVal _KeyParts As String, ByVal value As String) As String
     Dim crypto As New Util.CryptoRij("client" & _KeyParts)
+    If value = String.Empty Then
+      Return String.Empty
+    End If
 
     Return crypto.Decrypt(value)
   End Function

@@ -141,7 +141,7 @@ Module modMain
     If Not useridItem Is Nothing Then
       If useridItem.Params <> String.Empty Then
         Try
-          Dim crypto As New Util.CryptoRij("passwd")
+          Dim crypto As New Util.CryptoRij("CREDENTIAL_KEY")
           Dim userids() As String = crypto.Decrypt(useridItem.Params).Split("/"c)
           If userids.Length = 1 Then
             _SysNC = New System.Net.NetworkCredential(userids(0), "")

@@ -52,6 +52,7 @@ Public Class frmDialog
                 End If
             Next cl
         End If
+        MessageBox.Show(strText, Me.Text)
     End Sub
 
     Private Sub cmd_MSG_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmd_MSG.Click

@@ -334,7 +334,7 @@ Public Class frmDownLoader
 
 	'クライアントマネージャのチェック
 	Private Sub z_CheckClientManager(ByVal mgrItem As ParamItem)
-		Dim dl As New frmDownLoader
+		Dim dl As New frmDownLoader(__ManagerSettings)
 		dl.IsClientManager = True
 		dl.SysFolder = Application.StartupPath & "\"
 		dl.ConnUrl = mgrItem.GetParam("url")
@@ -494,7 +494,7 @@ Public Class frmDownLoader
 			Return ""
 		End If
 
-		Dim dl As New frmDownLoader
+		Dim dl As New frmDownLoader(__ManagerSettings)
 		dl.SysFolder = newFolder
 		dl.ConnUrl = newLcmUrl
 		dl.SysNC = SysNC
@@ -764,7 +764,7 @@ Public Class frmDownLoader
 							GoTo __ENDERR
 						End If
 					End If
-				Loop While retMessage = ""
+				Loop While retMessage <> ""
 
 				If pbrChecker.Value < pbrChecker.Maximum Then
 					pbrChecker.Value += 1
@@ -884,8 +884,8 @@ __ENDERR:
 			Else
 				fullBase = Path.GetFullPath(baseDir)
 			End If
-			If Not fullBase.EndsWith("\") Then
-				fullBase &= "\"
+			If Not fullBase.EndsWith(Path.DirectorySeparatorChar) Then
+				fullBase &= Path.DirectorySeparatorChar
 			End If
 			Return Path.GetFullPath(filePath).StartsWith(fullBase, StringComparison.OrdinalIgnoreCase)
 		Catch ex As Exception
