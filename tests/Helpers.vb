@@ -33,7 +33,7 @@ Public Class Dialogs
             If Not dialog.Modal OrElse Not dialog.Visible OrElse Busy.Contains(dialog) OrElse TypeOf dialog Is LClientManager.Gui.frmDownLoader Then Continue For
             Busy.Add(dialog)
             Dim text As String = TextOf(dialog)
-            Texts.Add(text)
+            Texts.Add(text) : IO.File.AppendAllText("/tmp/dialogs.log", dialog.GetType().Name & ": " & text.Replace(vbLf, " / ") & vbLf)
             Dim shown As Form = dialog
             dialog.BeginInvoke(New MethodInvoker(Sub() Press(shown, Answer(shown, text))))
         Next
@@ -110,12 +110,18 @@ Public Class Site
         Dim lines As New List(Of String) From {"[System]", "System#caption=" & name & "|company=ACME|" & systemParams, "[Files]"}
         For Each file As String In files
             Dim fileName As String = file.Split("#"c)(0)
-            lines.Add(file)
+            lines.Add(If(file.Contains("#"), file, file & "#"))
             If Not IO.File.Exists(Path.Combine(folder, fileName)) Then Put(name & "/" & fileName, "content of " & fileName)
         Next
         IO.File.WriteAllLines(Path.Combine(folder, name & ".lcm"), lines)
         Return Url(name & "/" & name & ".lcm")
     End Function
+
+    ''' <summary>Adds an item to the System section of a published list.</summary>
+    Public Sub AddSystemItem(ByVal name As String, ByVal item As String)
+        Dim file As String = Path.Combine(Served, name, name & ".lcm")
+        IO.File.WriteAllText(file, IO.File.ReadAllText(file).Replace("[Files]", item & vbLf & "[Files]"))
+    End Sub
 
     Public Sub Put(ByVal relative As String, ByVal content As String)
         Dim file As String = Path.Combine(Served, relative)

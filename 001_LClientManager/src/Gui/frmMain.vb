@@ -187,6 +187,7 @@ Public Class frmMain
         'システムフォルダからURL一覧を作成する
         BasePath = GetFolderPath(__ManagerSettings.BasePath)
         For Each SystemFolder As String In System.IO.Directory.GetDirectories(BasePath)
+            SystemFolder = BasePath & System.IO.Path.GetFileName(SystemFolder)
             'クライアント管理ファイル読込
             ClientManagerFile = New Item.ParamFile(SystemFolder & "\Client.lcm")
             If ClientManagerFile.FileExist = True Then
