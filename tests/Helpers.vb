@@ -33,7 +33,7 @@ Public Class Dialogs
             If Not dialog.Modal OrElse Not dialog.Visible OrElse Busy.Contains(dialog) OrElse TypeOf dialog Is LClientManager.Gui.frmDownLoader Then Continue For
             Busy.Add(dialog)
             Dim text As String = TextOf(dialog)
-            Texts.Add(text) : IO.File.AppendAllText("/tmp/dialogs.log", dialog.GetType().Name & ": " & text.Replace(vbLf, " / ") & vbLf)
+            Texts.Add(text)
             Dim shown As Form = dialog
             dialog.BeginInvoke(New MethodInvoker(Sub() Press(shown, Answer(shown, text))))
         Next
@@ -85,6 +85,9 @@ Public Class Site
         Directory.CreateDirectory(Systems)
         Directory.CreateDirectory(Desktop)
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Desktop)
+        For Each key As String In {"CheckSaveDEF", "CheckProxy", "CheckPasswd", "Proxy", "Login"}
+            SaveSetting("LLLdotNet", "LClientManager", key, "")
+        Next
         Settings.BasePath = FromStartup(Systems)
         Server = New LWebServer.WebServer(Port, Served, user, password)
         Server.Start()
@@ -156,6 +159,29 @@ Public Class Site
         Dim entry As Object = main.cboURL.Items.Cast(Of Object).FirstOrDefault(Function(i) i.ToString() = url)
         If entry IsNot Nothing Then main.cboURL.SelectedItem = entry
         Return main
+    End Function
+
+    ''' <summary>Copies the three programs into a program folder of the site's own, with a plain LClientManager.DEF naming the site's base folder.</summary>
+    Public Function InstallPrograms() As String
+        Dim folder As String = Path.Combine(Root, "program")
+        Directory.CreateDirectory(folder)
+        For Each program As String In {"LClientManager.exe", "LClientUpdater.exe", "LClientOptionSetting.exe"}
+            IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, program), Path.Combine(folder, program))
+        Next
+        IO.File.WriteAllText(Path.Combine(folder, "LClientManager.DEF"), "[Common]" & vbLf & "Props#base=..\Systems" & vbLf)
+        Return folder
+    End Function
+
+    ''' <summary>Starts a program as a process and presses Enter on the focused window until the condition holds, then ends the programs it left running.</summary>
+    Public Function Run(ByVal program As String, ByVal argument As String, ByVal condition As Func(Of Boolean)) As Boolean
+        Process.Start(New ProcessStartInfo("mono", """" & program & """ " & argument) With {.UseShellExecute = False})
+        Dim limit As Date = Date.Now.AddSeconds(60)
+        While Not condition() AndAlso Date.Now < limit
+            Threading.Thread.Sleep(1000)
+            Process.Start(New ProcessStartInfo("xdotool", "key Return") With {.UseShellExecute = False}).WaitForExit()
+        End While
+        Process.Start(New ProcessStartInfo("pkill", "-f " & Path.GetFileName(Root)) With {.UseShellExecute = False}).WaitForExit()
+        Return condition()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

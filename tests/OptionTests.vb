@@ -1,0 +1,87 @@
+Imports System.IO
+Imports LClientManager
+Imports LClientOptionSetting.Gui
+
+''' <summary>LClientOptionSetting and the settings it shares with the manager (jobs 15, 16).</summary>
+Public Class OptionTests
+
+    <Fact>
+    Public Sub Job16_OptionsDialogRefusesInvalidEntriesAndSavesWhatTheManagerReadsBack()
+        Using site As New Site()
+            Dim def As String = Path.Combine(site.Root, "LClientManager.DEF")
+            File.WriteAllText(def, "[Common]" & vbLf & "Props#timeout=20|base=Systems" & vbLf)
+            Using dialogs As New Dialogs(Function(f, t) "OK")
+                Using form As New frmProperty(New ClientManagerSettings(def))
+                    form.Show()
+                    Assert.Equal(20D, form.Timeout.Value)
+                    Assert.Equal("Systems", form.BasePath.Text)
+                    form.CheckSaveDEF.Checked = True
+                    form.CheckProxy.Checked = True
+                    form.ProxyPort.Text = "8080"
+                    form.cmdOK.PerformClick()
+                    form.ProxyAddress.Text = "proxy.local"
+                    form.ProxyPort.Text = ""
+                    form.cmdOK.PerformClick()
+                    form.ProxyPort.Text = "8080"
+                    form.CheckPasswd.Checked = True
+                    form.LoginPwd1.Text = "pw"
+                    form.LoginPwd2.Text = "other"
+                    form.cmdOK.PerformClick()
+                    Assert.True(form.Visible)
+                    form.LoginPwd2.Text = "pw"
+                    form.Timeout.Value = 45
+                    form.cboSize.Text = "512"
+                    form.UpdateURL.Text = "http://127.0.0.1/mgr/mgr.lcm"
+                    form.cmdOK.PerformClick()
+                    Assert.Equal(DialogResult.OK, form.DialogResult)
+                End Using
+                Assert.Equal({"プロキシサーバー アドレスが未設定です。", "プロキシサーバー ポートが未設定です。", "変更パスワードが不正です。"}, dialogs.Texts)
+            End Using
+            Dim saved As New ClientManagerSettings(def)
+            Assert.True(saved.DoSaveClientConfig)
+            Assert.Equal(45, saved.Timeout)
+            Assert.Equal(512, saved.RequestSize)
+            Assert.Equal("proxy.local", saved.ProxyAddress)
+            Assert.Equal("8080", saved.ProxyPort)
+            Assert.Equal("pw", saved.LoginPwd)
+            Assert.Equal("http://127.0.0.1/mgr/mgr.lcm", saved.UpdateUrl)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job16_LoginDialogStaysOpenOnAWrongPassword()
+        Using login As New frmLogin()
+            login.LoginPwd = "pw"
+            login.Show()
+            login.InputPwd.Text = "PW"
+            login.cmd_OK.PerformClick()
+            Assert.True(login.Visible)
+            login.InputPwd.Text = "pw"
+            login.cmd_OK.PerformClick()
+            Assert.Equal(DialogResult.OK, login.DialogResult)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job15_EncryptedDefIsReadBackWithItsValues()
+        Using site As New Site()
+            Dim def As String = Path.Combine(site.Root, "LClientManager.DEF")
+            Dim settings As New ClientManagerSettings(def)
+            settings.BasePath = "Systems"
+            settings.Timeout = 33
+            settings.RequestSize = 1024
+            settings.DoSetProxyConfig = True
+            settings.ProxyAddress = "proxy.local"
+            settings.ProxyPort = "3128"
+            settings.DoSetPassword = True
+            settings.LoginPwd = "pw"
+            settings.UpdateUrl = "http://127.0.0.1/mgr/mgr.lcm"
+            settings.Save()
+            Assert.DoesNotContain("proxy.local", File.ReadAllText(def))
+            Dim saved As New ClientManagerSettings(def)
+            Assert.Equal({"Systems", "33", "1024", "proxy.local", "3128", "pw", "http://127.0.0.1/mgr/mgr.lcm", "True"},
+                         {saved.BasePath, saved.Timeout.ToString(), saved.RequestSize.ToString(), saved.ProxyAddress, saved.ProxyPort, saved.LoginPwd, saved.UpdateUrl, saved.DoSetProxyConfig.ToString()})
+        End Using
+    End Sub
+
+End Class
