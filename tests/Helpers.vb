@@ -80,6 +80,8 @@ Public Class Site
     Public ReadOnly Server As LWebServer.WebServer
     Public ReadOnly Settings As New ClientManagerSettings(Path.Combine(Root, "LClientManager.DEF"))
 
+    Public ReadOnly ProxyPort As Integer = FreePort()
+
     Public Sub New(Optional ByVal user As String = Nothing, Optional ByVal password As String = Nothing)
         Directory.CreateDirectory(Served)
         Directory.CreateDirectory(Systems)
@@ -89,7 +91,7 @@ Public Class Site
             SaveSetting("LLLdotNet", "LClientManager", key, "")
         Next
         Settings.BasePath = FromStartup(Systems)
-        Server = New LWebServer.WebServer(Port, Served, user, password)
+        Server = New LWebServer.WebServer(Port, Served, user, password, ProxyPort)
         Server.Start()
     End Sub
 

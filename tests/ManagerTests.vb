@@ -251,8 +251,8 @@ Public Class ManagerTests
         Using site As New Site()
             site.Settings.RequestSize = 512
             site.Settings.ProxyAddress = "127.0.0.1"
-            site.Settings.ProxyPort = site.Port.ToString()
-            site.Register(site.Publish("Sample", "", "readme.txt"))
+            site.Settings.ProxyPort = site.ProxyPort.ToString()
+            site.Register(site.Publish("Sample", "", "readme.txt").Replace("127.0.0.1", "lcm.proxy.test"))
             Assert.Equal("content of readme.txt", File.ReadAllText(site.Installed("Sample", "readme.txt")))
             Assert.True(site.Server.ProxyRequests > 0)
         End Using

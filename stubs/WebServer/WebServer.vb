@@ -1,11 +1,12 @@
 ' Stand-in for the deployment web server, which is not part of this project.
 ' It serves a folder over HTTP on 127.0.0.1: GET and HEAD with Last-Modified and Content-Length,
 ' 404 for a missing file, optional Basic authentication (401), POST to ...Deployment_log.aspx kept
-' in the "log" folder under the served folder (answer "ok"), and, as a proxy, requests for an absolute URL
-' of its own address (counted in ProxyRequests).
-' Start: LWebServer.exe <port> <folder> [<user> <password>]
+' in the "log" folder under the served folder (answer "ok"). Given a proxy port, it also answers there as an
+' HTTP proxy for any host name, passing each request on to its own folder (counted in ProxyRequests).
+' Start: LWebServer.exe <port> <folder> [<proxy port or 0> [<user> <password>]]
 Imports System.IO
 Imports System.Net
+Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
 
@@ -14,9 +15,13 @@ Public Class WebServer
     Private ReadOnly Folder As String
     Private ReadOnly User As String
     Private ReadOnly Password As String
+    Private ReadOnly Port As Integer
+    Private ReadOnly ProxyListener As TcpListener = Nothing
     Public ProxyRequests As Integer = 0
 
-    Public Sub New(ByVal port As Integer, ByVal folder As String, Optional ByVal user As String = Nothing, Optional ByVal password As String = Nothing)
+    Public Sub New(ByVal port As Integer, ByVal folder As String, Optional ByVal user As String = Nothing, Optional ByVal password As String = Nothing, Optional ByVal proxyPort As Integer = 0)
+        Me.Port = port
+        If proxyPort <> 0 Then ProxyListener = New TcpListener(IPAddress.Loopback, proxyPort)
         Me.Folder = Path.GetFullPath(folder)
         Me.User = user
         Me.Password = password
@@ -30,7 +35,7 @@ Public Class WebServer
     End Property
 
     Public Shared Sub Main(ByVal args As String())
-        Dim server As New WebServer(Integer.Parse(args(0)), args(1), If(args.Length > 3, args(2), Nothing), If(args.Length > 3, args(3), Nothing))
+        Dim server As New WebServer(Integer.Parse(args(0)), args(1), If(args.Length > 4, args(3), Nothing), If(args.Length > 4, args(4), Nothing), If(args.Length > 2, Integer.Parse(args(2)), 0))
         server.Start()
         Console.WriteLine("Serving " & server.Folder & " on http://127.0.0.1:" & args(0) & "/")
         Thread.Sleep(Timeout.Infinite)
@@ -41,10 +46,64 @@ Public Class WebServer
         Dim loopThread As New Thread(AddressOf Accept)
         loopThread.IsBackground = True
         loopThread.Start()
+        If ProxyListener IsNot Nothing Then
+            ProxyListener.Start()
+            Dim proxyThread As New Thread(AddressOf ProxyAccept)
+            proxyThread.IsBackground = True
+            proxyThread.Start()
+        End If
     End Sub
 
     Public Sub [Stop]()
         Listener.Close()
+        If ProxyListener IsNot Nothing Then ProxyListener.Stop()
+    End Sub
+
+    Private Sub ProxyAccept()
+        While True
+            Try
+                ThreadPool.QueueUserWorkItem(Sub(c) Forward(DirectCast(c, TcpClient)), ProxyListener.AcceptTcpClient())
+            Catch ex As Exception
+                Exit While
+            End Try
+        End While
+    End Sub
+
+    ' Sends one request for an absolute URL on to this server's own port with the path alone, and the answer back
+    Private Sub Forward(ByVal client As TcpClient)
+        Dim latin1 As Encoding = Encoding.GetEncoding(28591)
+        Try
+            Using upstream As New TcpClient("127.0.0.1", Port)
+                Dim fromClient As NetworkStream = client.GetStream()
+                Dim head As New StringBuilder
+                While Not head.ToString().EndsWith(vbCrLf & vbCrLf)
+                    Dim value As Integer = fromClient.ReadByte()
+                    If value < 0 Then Return
+                    head.Append(ChrW(value))
+                End While
+                Dim lines As String() = head.ToString().Split(New String() {vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+                Dim requestLine As String() = lines(0).Split(" "c)
+                Interlocked.Increment(ProxyRequests)
+                Dim request As New StringBuilder(requestLine(0) & " " & New Uri(requestLine(1)).PathAndQuery & " HTTP/1.1" & vbCrLf & "Host: 127.0.0.1:" & Port & vbCrLf & "Connection: close" & vbCrLf)
+                For Each line As String In lines.Skip(1)
+                    Dim name As String = line.Split(":"c)(0).ToLower()
+                    If name <> "host" AndAlso name <> "connection" AndAlso name <> "proxy-connection" Then request.Append(line & vbCrLf)
+                Next
+                Dim toServer As NetworkStream = upstream.GetStream()
+                Dim requestHead As Byte() = latin1.GetBytes(request.ToString() & vbCrLf)
+                toServer.Write(requestHead, 0, requestHead.Length)
+                ThreadPool.QueueUserWorkItem(Sub(s)
+                                                 Try
+                                                     fromClient.CopyTo(toServer)
+                                                 Catch ex As Exception
+                                                 End Try
+                                             End Sub)
+                toServer.CopyTo(fromClient)
+            End Using
+        Catch ex As Exception
+        Finally
+            client.Close()
+        End Try
     End Sub
 
     Private Sub Accept()
@@ -62,7 +121,6 @@ Public Class WebServer
         Dim request As HttpListenerRequest = context.Request
         Dim response As HttpListenerResponse = context.Response
         Try
-            If request.RawUrl.StartsWith("http://") Then Interlocked.Increment(ProxyRequests)
             If User IsNot Nothing AndAlso request.Headers("Authorization") <> "Basic " & Convert.ToBase64String(Encoding.UTF8.GetBytes(User & ":" & Password)) Then
                 response.StatusCode = 401
                 response.AddHeader("WWW-Authenticate", "Basic realm=""lcm""")
