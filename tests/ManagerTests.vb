@@ -65,8 +65,11 @@ Public Class ManagerTests
             site.Put("Sample/changed.txt", "changed on the server")
             Dim served As String = Path.Combine(site.Served, "Sample", "changed.txt")
             Using dialogs As New Dialogs(Function(form, text)
-                                             If text.Contains("システムのアップデートがあります") Then File.Move(served, served & ".away")
-                                             If text.Contains("changed.txt") Then
+                                             If text.Contains("システムのアップデートがあります") Then
+                                                 File.Move(served, served & ".away")
+                                                 GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(CType(form, frmDialog).MSG, {EventArgs.Empty})
+                                             End If
+                                             If text.Contains("changed.txt") AndAlso text.Contains("404") Then
                                                  File.Move(served & ".away", served)
                                                  Return "Retry"
                                              End If
@@ -74,6 +77,7 @@ Public Class ManagerTests
                                          End Function)
                 Dim main As frmMain = site.OpenMain(url)
                 Assert.True(dialogs.Saw("システムのアップデートがあります"))
+                Assert.True(dialogs.Saw("changed.txt#") AndAlso dialogs.Saw("gone.txt#delete|status=delete"))
                 Assert.Equal("○", main.LvFiles.Items(2).SubItems(3).Text)
                 main.Close()
             End Using

@@ -48,18 +48,21 @@ Public Class OptionTests
         End Using
     End Sub
 
+    ''' <summary>The login dialog of both starts: the options program's and the manager's copy (jobs 1, 16).</summary>
     <Fact>
     Public Sub Job16_LoginDialogStaysOpenOnAWrongPassword()
-        Using login As New frmLogin()
+        For Each login As Object In {New frmLogin(), New LClientManager.Gui.frmLogin()}
             login.LoginPwd = "pw"
             login.Show()
-            login.InputPwd.Text = "PW"
-            login.cmd_OK.PerformClick()
-            Assert.True(login.Visible)
-            login.InputPwd.Text = "pw"
-            login.cmd_OK.PerformClick()
-            Assert.Equal(DialogResult.OK, login.DialogResult)
-        End Using
+            Dim form As Form = CType(login, Form)
+            form.Controls.Find("InputPwd", False)(0).Text = "PW"
+            CType(form.Controls.Find("cmd_OK", False)(0), Button).PerformClick()
+            Assert.True(form.Visible)
+            form.Controls.Find("InputPwd", False)(0).Text = "pw"
+            CType(form.Controls.Find("cmd_OK", False)(0), Button).PerformClick()
+            Assert.Equal(DialogResult.OK, form.DialogResult)
+            form.Dispose()
+        Next
     End Sub
 
     <Fact>
