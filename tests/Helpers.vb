@@ -122,6 +122,13 @@ Public Class Site
         Return Url(name & "/" & name & ".lcm")
     End Function
 
+    ''' <summary>Publishes "Sample" with readme.txt and start.exe, the tests' start program, as its start= program.</summary>
+    Public Function PublishStartable(ByVal systemParams As String) As String
+        Directory.CreateDirectory(Path.Combine(Served, "Sample"))
+        IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StartProbe.exe"), Path.Combine(Served, "Sample", "start.exe"))
+        Return Publish("Sample", "start=start.exe|" & systemParams, "start.exe", "readme.txt")
+    End Function
+
     ''' <summary>Adds an item to the System section of a published list.</summary>
     Public Sub AddSystemItem(ByVal name As String, ByVal item As String)
         Dim file As String = Path.Combine(Served, name, name & ".lcm")

@@ -153,9 +153,7 @@ Public Class ManagerTests
     <Fact>
     Public Sub Job6_RunStartProgramRunsItFromTheSystemFolderOrSaysThereIsNone()
         Using site As New Site()
-            Directory.CreateDirectory(Path.Combine(site.Served, "Sample"))
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StartProbe.exe"), Path.Combine(site.Served, "Sample", "start.exe"))
-            Dim url As String = site.Publish("Sample", "start=start.exe", "start.exe")
+            Dim url As String = site.PublishStartable("")
             Dim plain As String = site.Publish("Plain", "", "readme.txt")
             site.Register(url)
             site.Register(plain)

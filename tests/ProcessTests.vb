@@ -3,17 +3,11 @@ Imports System.IO
 ''' <summary>The programs started as processes: the manager with an argument, self-update and LClientUpdater (jobs 7, 8, 13, 17).</summary>
 Public Class ProcessTests
 
-    Private Shared Function PublishStartable(ByVal site As Site, ByVal systemParams As String) As String
-        Directory.CreateDirectory(Path.Combine(site.Served, "Sample"))
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StartProbe.exe"), Path.Combine(site.Served, "Sample", "start.exe"))
-        Return site.Publish("Sample", "start=start.exe|" & systemParams, "start.exe", "readme.txt")
-    End Function
-
     <Fact>
     Public Sub Job7_StartWithFolderNameOrLcmPathUpdatesAndStartsTheSystemAndOfflineWhenListSaysSo()
         Using site As New Site()
             Dim program As String = Path.Combine(site.InstallPrograms(), "LClientManager.exe")
-            PublishStartable(site, "offline")
+            site.PublishStartable("offline")
             site.Register(site.Url("Sample/Sample.lcm"))
             Dim started As String = site.Installed("Sample", "start.exe.txt")
             Dim readme As String = site.Installed("Sample", "readme.txt")
@@ -31,7 +25,7 @@ Public Class ProcessTests
     Public Sub Job8_StartWithListUrlUpdatesAndStartsTheRegisteredSystem()
         Using site As New Site()
             Dim program As String = Path.Combine(site.InstallPrograms(), "LClientManager.exe")
-            Dim url As String = PublishStartable(site, "")
+            Dim url As String = site.PublishStartable("")
             site.Register(url)
             site.Put("Sample/readme.txt", "new")
             Dim readme As String = site.Installed("Sample", "readme.txt")
@@ -46,7 +40,7 @@ Public Class ProcessTests
             site.Put("mgr/LClientUpdater.exe", "")
             File.Copy(Path.Combine(folder, "LClientUpdater.exe"), Path.Combine(site.Served, "mgr", "LClientUpdater.exe"), True)
             site.Publish("mgr", "folder=*", "LClientUpdater.exe", "extra.txt")
-            Dim url As String = PublishStartable(site, "")
+            Dim url As String = site.PublishStartable("")
             site.AddSystemItem("Sample", "MgrLcm#url=" & site.Url("mgr/mgr.lcm"))
             Assert.True(site.Run(Path.Combine(folder, "LClientManager.exe"), url, Function() File.Exists(site.Installed("Sample", "start.exe.txt"))))
             Assert.Equal("content of extra.txt", File.ReadAllText(Path.Combine(folder, "extra.txt")))

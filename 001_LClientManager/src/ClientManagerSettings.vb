@@ -329,10 +329,10 @@ Public Class ClientManagerSettings
 #Region "暗号化・複合化処理"
 
   Private Function DecryptParamValue(ByVal _KeyParts As String, ByVal value As String) As String
-    Dim crypto As New Util.CryptoRij("client" & _KeyParts)
     If value = String.Empty Then
       Return String.Empty
     End If
+    Dim crypto As New Util.CryptoRij("client" & _KeyParts)
 
     Return crypto.Decrypt(value)
   End Function

@@ -15,11 +15,7 @@ Public Class frmCredential
     Public frmDL As frmDownLoader = Nothing
 
     Private Sub cmd_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_OK.Click
-        If txtDomain.Text.Trim = "" Then
-            frmDL.SysNC = New System.Net.NetworkCredential(txtUser.Text.Trim, txtPassword.Text)
-        Else
-            frmDL.SysNC = New System.Net.NetworkCredential(txtUser.Text.Trim, txtPassword.Text, txtDomain.Text.Trim)
-        End If
+        frmDL.SysNC = New System.Net.NetworkCredential(txtUser.Text.Trim, txtPassword.Text, txtDomain.Text.Trim)
         frmDL.SaveCredMode = chkSave.Checked
         Me.DialogResult = DialogResult.OK
         Me.Close()
