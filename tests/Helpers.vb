@@ -80,7 +80,7 @@ Public Class Site
     Public ReadOnly Server As LWebServer.WebServer
     Public ReadOnly Settings As New ClientManagerSettings(Path.Combine(Root, "LClientManager.DEF"))
 
-    Public ReadOnly ProxyPort As Integer = FreePort()
+    Public ReadOnly ProxyPort As Integer = FreePort(Port)
 
     Public Sub New(Optional ByVal user As String = Nothing, Optional ByVal password As String = Nothing)
         Directory.CreateDirectory(Served)
@@ -95,11 +95,14 @@ Public Class Site
         Server.Start()
     End Sub
 
-    Public Shared Function FreePort() As Integer
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
+    ''' <summary>A free loopback port other than the one given (a port just closed may come again).</summary>
+    Public Shared Function FreePort(Optional ByVal other As Integer = 0) As Integer
+        Do
+            Dim probe As New TcpListener(IPAddress.Loopback, 0)
+            probe.Start()
+            FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
+            probe.Stop()
+        Loop While FreePort = other
     End Function
 
     ''' <summary>A relative base folder: the code puts every base folder under Application.StartupPath.</summary>
