@@ -65,8 +65,33 @@ Public Class OptionTests
         Next
     End Sub
 
+    ''' <summary>Proxy and password saved with the DEF box unticked go to the registry, and the DEF the build ships makes them read back.</summary>
     <Fact>
-    Public Sub Job15_EncryptedDefIsReadBackWithItsValues()
+    Public Sub Job16_UntickedDefBoxKeepsTheShippedDefAndTheRegistryValuesAreReadBack()
+        Using site As New Site()
+            Dim def As String = Path.Combine(site.Root, "LClientManager.DEF")
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LClientManager.DEF"), def)
+            Dim shipped As String = File.ReadAllText(def)
+            Using form As New frmProperty(New ClientManagerSettings(def))
+                form.Show()
+                Assert.False(form.CheckSaveDEF.Checked)
+                form.CheckProxy.Checked = True
+                form.ProxyAddress.Text = "proxy.local"
+                form.ProxyPort.Text = "8080"
+                form.CheckPasswd.Checked = True
+                form.LoginPwd1.Text = "pw"
+                form.LoginPwd2.Text = "pw"
+                form.cmdOK.PerformClick()
+            End Using
+            Assert.Equal(shipped, File.ReadAllText(def))
+            Dim saved As New ClientManagerSettings(def)
+            Assert.Equal({"proxy.local", "8080", "pw", "Systems", "20"}, {saved.ProxyAddress, saved.ProxyPort, saved.LoginPwd, saved.BasePath, saved.Timeout.ToString()})
+        End Using
+    End Sub
+
+    ''' <summary>An encrypted DEF is read back, and stays readable once the options dialog has saved plain values over it.</summary>
+    <Fact>
+    Public Sub Job15_EncryptedDefIsReadBackWithItsValuesAndAfterTheOptionsAreSavedOverIt()
         Using site As New Site()
             Dim def As String = Path.Combine(site.Root, "LClientManager.DEF")
             Dim settings As New ClientManagerSettings(def)
@@ -79,11 +104,19 @@ Public Class OptionTests
             settings.DoSetPassword = True
             settings.LoginPwd = "pw"
             settings.UpdateUrl = "http://127.0.0.1/mgr/mgr.lcm"
+            settings.DoSaveClientConfig = True
             settings.Save()
             Assert.DoesNotContain("proxy.local", File.ReadAllText(def))
             Dim saved As New ClientManagerSettings(def)
             Assert.Equal({"Systems", "33", "1024", "proxy.local", "3128", "pw", "http://127.0.0.1/mgr/mgr.lcm", "True"},
                          {saved.BasePath, saved.Timeout.ToString(), saved.RequestSize.ToString(), saved.ProxyAddress, saved.ProxyPort, saved.LoginPwd, saved.UpdateUrl, saved.DoSetProxyConfig.ToString()})
+            Using form As New frmProperty(saved)
+                form.Show()
+                form.Timeout.Value = 60
+                form.cmdOK.PerformClick()
+            End Using
+            Dim resaved As New ClientManagerSettings(def)
+            Assert.Equal({"60", "Systems"}, {resaved.Timeout.ToString(), resaved.BasePath})
         End Using
     End Sub
 

@@ -178,6 +178,7 @@ Public Class ClientManagerSettings
         propsItem = New Item.ParamItem(ClientManagerSettings.PARAM_PROPS, String.Empty)
         __ClientDef.AddItem(ClientManagerSettings.SECT_COMMON, propsItem)
       End If
+      propsItem.SetParam(KEY_ENCRYPT, "false")
       propsItem.SetParam(KEY_TIMEOUT, Me.__Timeout.ToString)
       propsItem.SetParam(KEY_REQUESTSIZE, Me.__RequestSize.ToString)
       propsItem.SetParam(KEY_BASEPATH, Me.__BasePath.Trim)
