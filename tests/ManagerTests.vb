@@ -33,6 +33,23 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub Job2_ListInXmlOrWithAnItemMarkerIsInstalledAndSavedWithItsItemsAndTexts()
+        Using site As New Site()
+            site.Put("Xml/readme.txt", "xml readme")
+            site.Put("Xml/Xml.lcm", "<?xml version=""1.0""?>" & vbLf & "<Document><Section Name=""System""><Item Name=""System"" Params=""caption=Xml|company=ACME"" /></Section>" &
+                     "<Section Name=""Files""><Item Name=""readme.txt"" /></Section></Document>")
+            site.Register(site.Url("Xml/Xml.lcm"))
+            Assert.Equal("xml readme", File.ReadAllText(site.Installed("Xml", "readme.txt")))
+            site.Put("Marked/readme.txt", "marked readme")
+            site.Put("Marked/Marked.lcm", "[System]" & vbLf & "System#caption=Marked|company=ACME" & vbLf & " a note" & vbLf & "[Files#item=@]" & vbLf & "@readme.txt#caption=Readme")
+            site.Register(site.Url("Marked/Marked.lcm"))
+            Dim lcm As New Item.ParamFile(site.Installed("Marked", "Client.lcm"))
+            Assert.Equal(" a note", lcm.GetItem("System", "System").Texts)
+            Assert.Equal("Readme", lcm.GetItem("Files", "readme.txt").GetParam("caption"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Job1_MainWindowListsRegisteredSystemsWithTheirItemsAndFiles()
         Using site As New Site()
             Dim url As String = site.Publish("Sample", "start=start.exe", "readme.txt#caption=Readme", "old.txt#caption=Old|delete")
@@ -84,6 +101,26 @@ Public Class ManagerTests
             Assert.Equal("changed on the server", File.ReadAllText(site.Installed("Sample", "changed.txt")))
             Assert.Equal("CONTENT OF KEEP.TXT", File.ReadAllText(keep))
             Assert.False(File.Exists(site.Installed("Sample", "gone.txt")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job3_FileInUseIsReportedAndInstalledWhenTheUserRetries()
+        Using site As New Site()
+            Dim url As String = site.Publish("Sample", "", "readme.txt", "sub/data.txt")
+            site.Register(url)
+            site.Put("Sample/readme.txt", "new readme")
+            site.Put("Sample/sub/data.txt", "new data")
+            Dim inUse As New FileStream(site.Installed("Sample", "readme.txt"), FileMode.Open, FileAccess.Read, FileShare.None)
+            Using dialogs As New Dialogs(Function(form, text)
+                                             inUse.Close()
+                                             Return "OK"
+                                         End Function)
+                site.OpenMain(url).Close()
+                Assert.True(dialogs.Saw("ファイルのインストール中にエラーがありました。"))
+            End Using
+            Assert.Equal("new readme", File.ReadAllText(site.Installed("Sample", "readme.txt")))
+            Assert.Equal("new data", File.ReadAllText(site.Installed("Sample", "sub/data.txt")))
         End Using
     End Sub
 

@@ -38,9 +38,9 @@ Public Class frmDialog
     End Sub
 
     Private Sub MSG_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MSG.Click
-        Dim sec As LClientManager.Item.ParamSection
+        Dim sec As LClientManager.Item.ParamSection = Nothing
         Dim strText As String = ""
-        sec = LcmFile.GetSection("Files")
+        If Not LcmFile Is Nothing Then sec = LcmFile.GetSection("Files")
         Dim cl As LClientManager.Item.ParamItem
         Dim strStatus As String
         If Not sec Is Nothing Then
@@ -60,6 +60,7 @@ Public Class frmDialog
         Dim d As New frmDialogMsg
         d.lblMSG.Text = ReadmeText
         d.ShowDialog(Me)
+        d.Dispose()
     End Sub
 
     Private Sub frmDialog_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize

@@ -328,6 +328,7 @@ Public Class frmDownLoader
 			End If
 			lcmFile.Save()
 		Catch ex As Exception
+			MessageBox.Show("クライアント管理ファイルを保存できません。" & vbLf & vbLf & ex.Message, "LLL/.net クライアントマネージャ")
 		End Try
 
 	End Sub
@@ -937,13 +938,16 @@ __ENDERR:
 		For Each src_dir As String In src_dirs
 			Dim d_info As New DirectoryInfo(src_dir)
 			Dim dirName As String = d_info.Name
+			Dim subMessage As String
 			If backDir Is Nothing Then
-				message = z_MoveDirectoryFiles(src_dir, destDir & dirName, Nothing)
+				subMessage = z_MoveDirectoryFiles(src_dir, destDir & dirName, Nothing)
 			Else
-				message = z_MoveDirectoryFiles(src_dir, destDir & dirName, backDir & dirName)
+				subMessage = z_MoveDirectoryFiles(src_dir, destDir & dirName, backDir & dirName)
 			End If
-			If message = "" Then
+			If subMessage = "" Then
 				Directory.Delete(src_dir)
+			Else
+				message = subMessage
 			End If
 		Next
 
@@ -971,19 +975,22 @@ __ENDERR:
 				Dim wRes As WebResponse = wReq.GetResponse()
 				Dim strm As Stream = wRes.GetResponseStream()
 				Dim strmFile As New FileStream(destFile, FileMode.Create)
-				Dim readBuff(4096) As Byte
-				Dim buffSize As Integer = __ManagerSettings.RequestSize
-				If buffSize > readBuff.Length OrElse buffSize < 256 Then
-					buffSize = 1024
-				End If
-				Dim recvCount As Integer = strm.Read(readBuff, 0, buffSize)
-				Do While recvCount > 0
-					strmFile.Write(readBuff, 0, recvCount)
-					recvCount = strm.Read(readBuff, 0, buffSize)
-				Loop
-				strm.Close()
-				strmFile.Close()
-				wRes.Close()
+				Try
+					Dim readBuff(4096) As Byte
+					Dim buffSize As Integer = __ManagerSettings.RequestSize
+					If buffSize > readBuff.Length OrElse buffSize < 256 Then
+						buffSize = 1024
+					End If
+					Dim recvCount As Integer = strm.Read(readBuff, 0, buffSize)
+					Do While recvCount > 0
+						strmFile.Write(readBuff, 0, recvCount)
+						recvCount = strm.Read(readBuff, 0, buffSize)
+					Loop
+				Finally
+					strm.Close()
+					strmFile.Close()
+					wRes.Close()
+				End Try
 			End If
 
 		Catch ex As Exception
@@ -1077,8 +1084,6 @@ __ENDERR:
 				postStrm.Write(buff, 0, recvCount)
 				recvCount = infoStrm.Read(buff, 0, buff.Length)
 			Loop
-			infoStrm.Close()
-			File.Delete(infoPath)
 
 			postStrm.Write(bytBound, 0, bytBound.Length)
 			postStrm.Close()
@@ -1096,6 +1101,9 @@ __ENDERR:
 			End If
 		Catch ex As Exception
 			MessageBox.Show("ログ送信エラー" & vbLf & vbLf & ex.Message, "LLL/.net クライアントマネージャ")
+		Finally
+			infoStrm.Close()
+			File.Delete(infoPath)
 		End Try
 	End Sub
 

@@ -270,6 +270,7 @@ Public Class frmMain
                 '中断エラーの場合、再入力
                 If fromTopDownloader.AbortMsg = String.Empty Then Exit Do
             Else
+                InputUrl = SelectedUrl
                 Exit Do
             End If
         Loop

@@ -25,9 +25,8 @@ Public Class frmNewURL
         If urlText.IndexOf(" ") >= 0 Then
             MessageBox.Show("URLアドレスが不正です。", "LLL/.net クライアントマネージャ", MessageBoxButtons.OK) : Exit Sub
         End If
-        ' Requires a ".lcm" ending: for "b.lcm", index 1 equals length 5 minus 4. Empty text gives
-        ' -1 versus -4 and fails.
-        If urlText.LastIndexOf(".lcm") <> (urlText.Length - 4) Then
+        ' Requires a ".lcm" ending.
+        If Not urlText.EndsWith(".lcm") Then
             MessageBox.Show("http://(URLアドレス)/(ディレクトリ)/(ダウンロードリスト).lcm の形式で入力してください。", "LLL/.net クライアントマネージャ", MessageBoxButtons.OK) : Exit Sub
         End If
         ' The caller fills UrlList; the trimmed text must match an entry exactly.

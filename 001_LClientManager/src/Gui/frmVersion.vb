@@ -71,6 +71,7 @@ Namespace Gui
                 MessageBox.Show("アップデートはありません。", _
                                 "LLL/.net クライアントマネージャ", MessageBoxButtons.OK)
             End If
+            frm.Dispose()
         End Sub
 
     End Class

@@ -109,7 +109,7 @@ Public Class ParamFile
                 xpos = line.IndexOf(sItem)
                 If xpos = 0 Then
                     ' The initialize line of the new parameter item
-                    item = New ParamItem(line.Substring(1))
+                    item = New ParamItem(line.Substring(sItem.Length))
                     If section Is Nothing Then section = Me.AddSection(String.Empty)
                     section.AddItem(item)
                 Else
@@ -136,32 +136,36 @@ Public Class ParamFile
         xtr.XmlResolver = Nothing
         xtr.WhitespaceHandling = WhitespaceHandling.None
 
-        Do While xtr.Read()
-            Dim sname, sprms, iname, iprms As String
-            Select Case xtr.NodeType
-                Case XmlNodeType.Element
-                    Select Case xtr.Name
-                        Case "Document"
-                            'skip
+        Try
+            Do While xtr.Read()
+                Dim sname, sprms, iname, iprms As String
+                Select Case xtr.NodeType
+                    Case XmlNodeType.Element
+                        Select Case xtr.Name
+                            Case "Document"
+                                'skip
 
-                        Case "Section"
-                            sname = xtr.GetAttribute("Name")
-                            sprms = xtr.GetAttribute("Params")
+                            Case "Section"
+                                sname = xtr.GetAttribute("Name")
+                                sprms = xtr.GetAttribute("Params")
 
-                            section = Me.AddSection(sname)
-                            If sprms IsNot Nothing Then section.Params = sprms
+                                section = Me.AddSection(sname)
+                                If sprms IsNot Nothing Then section.Params = sprms
 
-                        Case "Item"
-                            iname = xtr.GetAttribute("Name")
-                            iprms = xtr.GetAttribute("Params")
+                            Case "Item"
+                                iname = xtr.GetAttribute("Name")
+                                iprms = xtr.GetAttribute("Params")
+                                If iprms Is Nothing Then iprms = String.Empty
 
-                            item = New ParamItem(iname, iprms)
-                            If section Is Nothing Then section = Me.AddSection(String.Empty)
-                            section.AddItem(item)
-                    End Select
-            End Select
-        Loop
-        xtr.Close()
+                                item = New ParamItem(iname, iprms)
+                                If section Is Nothing Then section = Me.AddSection(String.Empty)
+                                section.AddItem(item)
+                        End Select
+                End Select
+            Loop
+        Finally
+            xtr.Close()
+        End Try
     End Sub
 
     '=================================================================================================
@@ -184,7 +188,8 @@ Public Class ParamFile
             ' Output to the file the lines of all the parameters of the section
             ' Текстовые строки параметров секции. Выводим в файл строки всех параметров секции
             For Each prit In sect.Items
-                PrintLine(fn, prit.ToString())
+                PrintLine(fn, sect.GetParam("item") & prit.ToString())
+                If prit.Texts <> String.Empty Then PrintLine(fn, prit.Texts)
             Next
         Next
         FileClose(fn)
@@ -212,6 +217,7 @@ Public Class ParamFile
 
     Public Sub UpdateItem(ByVal sectionName As String, ByVal prmItem As ParamItem)
         Dim sect As ParamSection = Me.GetSection(sectionName)
+        If sect Is Nothing Then sect = Me.AddSection(sectionName)
         sect.UpdateItem(prmItem)
     End Sub
 

@@ -20,7 +20,8 @@ Public Class clsIconLoader
             info = New SHFILEINFO()
 
             SHGetFileInfo(exeFile, 0, info, Marshal.SizeOf(info), SHGFI_ICON)
-            icn = Icon.FromHandle(info.hIcon)
+            icn = CType(Icon.FromHandle(info.hIcon).Clone(), Icon)
+            DestroyIcon(info.hIcon)
 
         End If
 
@@ -40,6 +41,10 @@ Public Class clsIconLoader
 
     <DllImport("Shell32.dll", EntryPoint:="SHGetFileInfo", CharSet:=CharSet.Auto)> _
     Public Shared Function SHGetFileInfo(ByVal pszPath As String, ByVal dwFileAttributes As Int32, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Int32, ByVal uFlags As Int32) As IntPtr
+    End Function
+
+    <DllImport("User32.dll")> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
     End Function
 
     Private Const SHGFI_ICON As Int32 = &H100

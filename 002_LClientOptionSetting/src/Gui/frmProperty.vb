@@ -75,7 +75,7 @@ Namespace Gui
 
             BasePath.Items.Add(_BasePath)
 
-            Dim _MyDocFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
+            Dim _MyDocFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
 
             ' Each extra choice is skipped when it equals the stored path, so the list holds no
             ' duplicate.
@@ -140,11 +140,11 @@ Namespace Gui
                 ' port.
                 If Me.ProxyAddress.Text = String.Empty Then
                     _ErrMsg = "プロキシサーバー アドレスが未設定です。"
+                    Me.ProxyAddress.Focus()
                 ElseIf Me.ProxyPort.Text = String.Empty Then
                     _ErrMsg = "プロキシサーバー ポートが未設定です。"
+                    Me.ProxyPort.Focus()
                 End If
-
-                Me.ProxyAddress.Focus()
             End If
 
             ' パスワード設定は有効か
