@@ -187,8 +187,9 @@ Public Class ParamFile
             ' The text lines of all parameters of the section. 
             ' Output to the file the lines of all the parameters of the section
             ' Текстовые строки параметров секции. Выводим в файл строки всех параметров секции
+            Dim sItem As String = sect.GetParam("item")
             For Each prit In sect.Items
-                PrintLine(fn, sect.GetParam("item") & prit.ToString())
+                PrintLine(fn, sItem & prit.ToString())
                 If prit.Texts <> String.Empty Then PrintLine(fn, prit.Texts)
             Next
         Next
