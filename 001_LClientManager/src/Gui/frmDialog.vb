@@ -21,7 +21,7 @@ Public Class frmDialog
     Public ConnUrl As String = ""
     Public ReadmeText As String = ""
 
-    Private Sub frmSystem_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = "ZALRATO/.net クライアントマネージャ"
         Call z_DisplaySystem("ダウンロードURL", ConnUrl)
         ' Without LcmFile only the URL row is shown.

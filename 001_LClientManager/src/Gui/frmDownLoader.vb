@@ -64,7 +64,7 @@ Public Class frmDownLoader
 	End Sub
 
 	'フォームロード時のイベント ダウンロードチェックシーケンス
-	Private Sub frmCheckLoader_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+	Private Sub frmDownLoader_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim result As String
 		Dim LcmMgrItem As ParamItem
 		Dim LcmFile As New ParamFile(SysFolder & "Client.lcm")
@@ -191,7 +191,7 @@ Public Class frmDownLoader
 
 	End Sub
 
-	Private Sub frmCheckLoader_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+	Private Sub frmDownLoader_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		If Not NormalClose AndAlso (AbortMsg = "") Then
 			AbortMsg = "フォームクローズ"
 		End If

@@ -48,7 +48,7 @@ Namespace Gui
         ''' <param name="sender">イベント発生元</param>
         ''' <param name="e">イベントデータ</param>
         ''' <remarks></remarks>
-        Private Sub frmOption_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Private Sub frmProperty_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
             ' 現在のクライアント設定を読込み表示する.
             CheckSaveDEF.Checked = __ManagerSettings.DoSaveClientConfig
@@ -117,7 +117,7 @@ Namespace Gui
         ''' <param name="sender">イベント発生元</param>
         ''' <param name="e">イベントデータ</param>
         ''' <remarks></remarks>
-        Private Sub CheckProxy_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckProxy.CheckedChanged
+        Private Sub CheckProxy_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckProxy.CheckedChanged
             Me.GroupProxy.Enabled = CheckProxy.Checked
         End Sub
 
