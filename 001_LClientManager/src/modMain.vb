@@ -47,8 +47,8 @@ Module modMain
       For Each sysDir As String In sysFolders
         Dim lcmFile As New Item.ParamFile(sysDir & "\" & M_ClientLcm)
         If lcmFile.FileExist Then
-          Dim useridItem As Item.ParamItem = lcmFile.GetItem("System", "Connect")
-          If Not useridItem Is Nothing AndAlso connUrl = useridItem.GetParam("url") Then
+          Dim connectItem As Item.ParamItem = lcmFile.GetItem("System", "Connect")
+          If Not connectItem Is Nothing AndAlso connUrl = connectItem.GetParam("url") Then
             'ログオンパラメータがダウンロード中のシステムと一致するシステムに行く
             M_StartLcmFile = lcmFile
             startFolder = sysDir & "\"

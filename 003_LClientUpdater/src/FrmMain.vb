@@ -35,12 +35,9 @@ Public Class frmMain
         'フォルダ移動
         '   ダウンロードフォルダ→メインフォルダ
         '   バックアップ：コピー元＞コピー先
-        Dim src_dir As String
-
         Dim s_dir As String = Application.StartupPath & "\"
         Dim d_dir As String = s_dir & "_ldownload\"
         Dim back_dir As String = s_dir & "_lbackup\"
-        src_dir = s_dir
 
         Dim sMsg As String
         ' Moved files are gone from the download folder, so each retry handles only what is left.
@@ -48,7 +45,7 @@ Public Class frmMain
         While True
             ' The download folder is the move source and the program folder the target, so only
             ' program files about to be overwritten get backed up.
-            sMsg = Me.z_MoveDirectoryFiles(d_dir, src_dir, back_dir)
+            sMsg = Me.z_MoveDirectoryFiles(d_dir, s_dir, back_dir)
             If sMsg = "" Then Exit While
             sMsg = "クライアントマネージャの更新中にエラーがありました。" _
                 & vbLf & vbLf & "実行中のプログラムがあれば終了して再実行して下さい。"
@@ -87,9 +84,8 @@ Public Class frmMain
             If StartPrm <> "" Then
                 ' The path is quoted for spaces; the parameter is appended as is.
                 Dim execStr As String = """" & s_dir & Me.ClientManager & ".exe"" " & StartPrm
-                Dim rc As Integer
                 Try
-                    rc = Shell(execStr)
+                    Shell(execStr)
                 Catch ex As Exception
                     MessageBox.Show("クライアントマネージャを再起動できません。" _
                         & vbLf & vbLf & execStr, Me.ProgramName, MessageBoxButtons.OK)

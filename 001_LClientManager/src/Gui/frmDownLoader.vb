@@ -345,7 +345,7 @@ Public Class frmDownLoader
 			If dl.AbortMsg = "" Then
 				Dim path As String = """" & Application.StartupPath & "\" & "LClientUpdater.exe" & """ " & ConnUrl
 				Try
-					Dim taskId As Integer = Shell(path, AppWinStyle.MinimizedFocus, False, -1)
+					Shell(path, AppWinStyle.MinimizedFocus, False, -1)
 					Me.TopMost = False
 				Catch ex As Exception
 					MessageBox.Show("クライアントアップデータの起動に失敗しました。" & vbLf & vbLf & path, _
@@ -959,9 +959,9 @@ __ENDERR:
 	Private Function z_RequestFile(ByVal urlFile As String, ByVal destFile As String) As String
 		Dim retMessage As String = ""
 		Try
-			Dim permit As Integer = destFile.LastIndexOf("\")
-			If permit > 0 Then
-				Dim pathFile As String = destFile.Substring(0, permit)
+			Dim dirPos As Integer = destFile.LastIndexOf("\")
+			If dirPos > 0 Then
+				Dim pathFile As String = destFile.Substring(0, dirPos)
 				If Not Directory.Exists(pathFile) Then
 					Directory.CreateDirectory(pathFile)
 				End If
@@ -1055,8 +1055,8 @@ __ENDERR:
 		Dim bytLogin() As Byte = Encoding.UTF8.GetBytes(loginItem.Params)
 
 		strHdr = newLine & "--" & boundaries & newLine
-		Dim remoteIP As String = loginItem.GetParam("host")
-		strHdr &= "Content-Disposition: form-data; name=""folder""; filename=""" & remoteIP & ".info""" & newLine
+		Dim hostName As String = loginItem.GetParam("host")
+		strHdr &= "Content-Disposition: form-data; name=""folder""; filename=""" & hostName & ".info""" & newLine
 		strHdr &= "Content-Type: application/octet-stream" & newLine & newLine
 		Dim bytHdr2() As Byte = Encoding.UTF8.GetBytes(strHdr)
 
@@ -1210,12 +1210,12 @@ __ENDERR:
 
 	Private Function z_GetLoginItem() As ParamItem
 		Dim paramItem As New ParamItem("login", "")
-		Dim m_name As String = System.Net.Dns.GetHostName
-		Dim m_addrs() As IPAddress = System.Net.Dns.Resolve(m_name).AddressList
+		Dim hostName As String = System.Net.Dns.GetHostName
+		Dim hostAddrs() As IPAddress = System.Net.Dns.Resolve(hostName).AddressList
 
-		paramItem.SetParam("host", m_name)
-		If m_addrs.Length > 0 Then
-			paramItem.SetParam("ip", m_addrs(0).ToString)
+		paramItem.SetParam("host", hostName)
+		If hostAddrs.Length > 0 Then
+			paramItem.SetParam("ip", hostAddrs(0).ToString)
 		End If
 		paramItem.SetParam("lcm", LcmName)
 		paramItem.SetParam("ver", UrlLcmFile.GetParam("ver"))
@@ -1225,11 +1225,10 @@ __ENDERR:
 			paramItem.SetParam("ncuser", SysNC.UserName)
 		End If
 
-		Dim dlCount As Integer = DownloadCount
 		If IsNewSystem Then
 			paramItem.SetParam("download", "all")
-		ElseIf dlCount > 0 Then
-			paramItem.SetParam("download", dlCount)
+		ElseIf DownloadCount > 0 Then
+			paramItem.SetParam("download", DownloadCount)
 		End If
 		If AbortMsg <> "" Then
 			paramItem.SetParam("status", AbortMsg)

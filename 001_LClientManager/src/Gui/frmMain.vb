@@ -29,18 +29,18 @@ Public Class frmMain
     ''' <param name="sender">イベントの発生元</param>
     ''' <param name="e">イベントの情報</param>
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim Manipulate As String
-        Dim ManipulateSizeLocation() As String
+        Dim SizeLocation As String
+        Dim SizeLocationValues() As String
         Dim rect As Rectangle
         Dim screenSize As Size
 
-        Manipulate = M_GetSetting("FormMain", String.Empty)
-        If Manipulate <> String.Empty Then
+        SizeLocation = M_GetSetting("FormMain", String.Empty)
+        If SizeLocation <> String.Empty Then
             'フォームサイズと表示位置の復帰
-            ManipulateSizeLocation = Manipulate.Split(","c)
-            Me.Size = New Size(Integer.Parse(ManipulateSizeLocation(0)), _
-                Integer.Parse(ManipulateSizeLocation(1)))
-            Me.Location = New Point(Integer.Parse(ManipulateSizeLocation(2)), Integer.Parse(ManipulateSizeLocation(3)))
+            SizeLocationValues = SizeLocation.Split(","c)
+            Me.Size = New Size(Integer.Parse(SizeLocationValues(0)), _
+                Integer.Parse(SizeLocationValues(1)))
+            Me.Location = New Point(Integer.Parse(SizeLocationValues(2)), Integer.Parse(SizeLocationValues(3)))
         Else
             'デフォルトのサイズ設定
             rect = System.Windows.Forms.Screen.PrimaryScreen.Bounds
@@ -59,16 +59,16 @@ Public Class frmMain
     ''' <param name="sender">イベントの発生元</param>
     ''' <param name="e">イベントの情報</param>
     Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Dim ManipulateParam As String
+        Dim SizeLocation As String
 
         If Me.WindowState = System.Windows.Forms.FormWindowState.Normal Then
             'フォームサイズと表示位置の保存
-            ManipulateParam = _
+            SizeLocation = _
                 Me.Size.Width & "," & _
                 Me.Size.Height & "," & _
                 Me.Location.X & "," & _
                 Me.Location.Y
-            M_SaveSetting("FormMain", ManipulateParam)
+            M_SaveSetting("FormMain", SizeLocation)
         End If
     End Sub
 
@@ -242,7 +242,7 @@ Public Class frmMain
     Private Sub z_SystemNew()
         Dim FormNewURL As frmNewURL
         Dim ListSystem As WebSystem
-        Dim fromTopDownloader As frmDownLoader
+        Dim formDownLoader As frmDownLoader
 
         Dim InputUrl As String
 
@@ -263,12 +263,12 @@ Public Class frmMain
                 InputUrl = FormNewURL.cboURL.Text.Trim
 
                 'ダウンロード画面へ制御移行
-                fromTopDownloader = New frmDownLoader(__ManagerSettings)
-                fromTopDownloader.ConnUrl = InputUrl
-                fromTopDownloader.ShowDialog()
+                formDownLoader = New frmDownLoader(__ManagerSettings)
+                formDownLoader.ConnUrl = InputUrl
+                formDownLoader.ShowDialog()
 
                 '中断エラーの場合、再入力
-                If fromTopDownloader.AbortMsg = String.Empty Then Exit Do
+                If formDownLoader.AbortMsg = String.Empty Then Exit Do
             Else
                 InputUrl = SelectedUrl
                 Exit Do
@@ -290,7 +290,7 @@ Public Class frmMain
     Private Sub z_SystemDelete()
 
         Dim SelectedSystem As WebSystem
-        Dim IsDelete As Integer
+        Dim DeleteAnswer As DialogResult
 
         '表示中システム取得
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
@@ -300,9 +300,9 @@ Public Class frmMain
         End If
 
         '削除可否の確認
-        IsDelete = MessageBox.Show("システムを削除します。よろしいですか？", _
+        DeleteAnswer = MessageBox.Show("システムを削除します。よろしいですか？", _
             "LLL/.net クライアントマネージャ", System.Windows.Forms.MessageBoxButtons.OKCancel)
-        If IsDelete <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+        If DeleteAnswer <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         'システムの削除
         M_DeleteSystem(SelectedSystem.SysFolder, SelectedSystem.LcmFile.GetParam("caption"))
@@ -314,7 +314,7 @@ Public Class frmMain
     ''' <summary>システムホームの更新</summary>
     Private Sub z_DisplaySystem()
         Dim SelectedSystem As WebSystem
-        Dim fromTopDownloader As frmDownLoader
+        Dim formDownLoader As frmDownLoader
 
         '表示中システム取得
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
@@ -324,11 +324,11 @@ Public Class frmMain
         End If
 
         'ダウンロード画面へ制御移行
-        fromTopDownloader = New frmDownLoader(__ManagerSettings)
-        fromTopDownloader.SysFolder = SelectedSystem.SysFolder  'VSVN-5
-        fromTopDownloader.ConnUrl = SelectedSystem.ConnUrl      'VSVN-5
-        fromTopDownloader.SysNC = SelectedSystem.SysNC          'VSVN-5
-        fromTopDownloader.ShowDialog()
+        formDownLoader = New frmDownLoader(__ManagerSettings)
+        formDownLoader.SysFolder = SelectedSystem.SysFolder  'VSVN-5
+        formDownLoader.ConnUrl = SelectedSystem.ConnUrl      'VSVN-5
+        formDownLoader.SysNC = SelectedSystem.SysNC          'VSVN-5
+        formDownLoader.ShowDialog()
         '操作コンボボックスの再設定
         SelectedUrl = SelectedSystem.ConnUrl
         z_SetComboUrls()
