@@ -67,7 +67,7 @@ Public Class frmDownLoader
 	Private Sub frmDownLoader_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Dim result As String
 		Dim LcmMgrItem As ParamItem
-		Dim LcmFile As New ParamFile(SysFolder & "Client.lcm")
+		Dim LcmFile As New ParamFile(SysFolder & M_ClientLcm)
 
 		If LcmFile.FileExist Then
 			SystemUser = LcmFile.GetParam("company")
@@ -173,7 +173,7 @@ Public Class frmDownLoader
 			End If
 		End If
 
-		UrlLcmFile.ParamsFile = SysFolder & "Client.lcm"
+		UrlLcmFile.ParamsFile = SysFolder & M_ClientLcm
 
 		'[ Lcmファイルをセーブしてデスクトップアイコンを作成する ]
 		z_SaveLcmFile(UrlLcmFile)
@@ -215,7 +215,7 @@ Public Class frmDownLoader
 			LcmName = url.Substring(pos + 1, url.Length - pos - 5)
 		Else
 			Dim formatMsg As String = "URLアドレスの形式が不正です。"
-			MessageBox.Show(url & vbLf & vbLf & formatMsg, "LLL/.net クライアントマネージャ")
+			MessageBox.Show(url & vbLf & vbLf & formatMsg, M_ProgramName)
 			Return formatMsg
 		End If
 
@@ -233,7 +233,7 @@ Public Class frmDownLoader
 				End If
 			End If
 			If message <> "" Then
-				MessageBox.Show(url & vbLf & vbLf & message, "LLL/.net クライアントマネージャ")
+				MessageBox.Show(url & vbLf & vbLf & message, M_ProgramName)
 				Return ""
 			End If
 		Loop While retry
@@ -246,7 +246,7 @@ Public Class frmDownLoader
 		secFiles = lcmFile.GetSection("Files")
 		If sysItem Is Nothing Or secFiles Is Nothing Then
 			Dim dataMsg As String = "ダウンロードリストのデータ形式が不正です。"
-			MessageBox.Show(dataMsg, "LLL/.net クライアントマネージャ")
+			MessageBox.Show(dataMsg, M_ProgramName)
 			Return dataMsg
 		End If
 
@@ -259,12 +259,12 @@ Public Class frmDownLoader
 				Dim limit As String = crypto.Decrypt(licenseItem.Params)
 				If limit <> "OK" AndAlso Date.Parse(limit) < Date.Today Then
 					Dim expiredMsg As String = "ライセンス評価期限が過ぎています。"
-					MessageBox.Show(expiredMsg, "LLL/.net クライアントマネージャ")
+					MessageBox.Show(expiredMsg, M_ProgramName)
 					Return expiredMsg
 				End If
 			Catch ex As Exception
 				Dim invalidMsg As String = "ライセンスデータが不正です。"
-				MessageBox.Show(invalidMsg, "LLL/.net クライアントマネージャ")
+				MessageBox.Show(invalidMsg, M_ProgramName)
 				Return invalidMsg
 			End Try
 		End If
@@ -328,7 +328,7 @@ Public Class frmDownLoader
 			End If
 			lcmFile.Save()
 		Catch ex As Exception
-			MessageBox.Show("クライアント管理ファイルを保存できません。" & vbLf & vbLf & ex.Message, "LLL/.net クライアントマネージャ")
+			MessageBox.Show("クライアント管理ファイルを保存できません。" & vbLf & vbLf & ex.Message, M_ProgramName)
 		End Try
 
 	End Sub
@@ -349,13 +349,13 @@ Public Class frmDownLoader
 					Me.TopMost = False
 				Catch ex As Exception
 					MessageBox.Show("クライアントアップデータの起動に失敗しました。" & vbLf & vbLf & path, _
-					 "LLL/.net クライアントマネージャ")
+					 M_ProgramName)
 				End Try
 				Me.Close()
 				End
 			Else
 				If MessageBox.Show("｢" & SystemName & "｣ を実行しますか？", _
-				 "LLL/.net クライアントマネージャ", _
+				 M_ProgramName, _
 				 MessageBoxButtons.YesNo) = DialogResult.No Then
 
 					End
@@ -397,7 +397,7 @@ Public Class frmDownLoader
 				End If
 			Else
 				MessageBox.Show("このシステムは削除されています。登録や実行はできません。", _
-				 "LLL/.net クライアントマネージャ")
+				 M_ProgramName)
 				message = "システム削除済み"
 
 			End If
@@ -424,7 +424,7 @@ Public Class frmDownLoader
 			Directory.CreateDirectory(SysFolder)
 			IsNewSystem = True
 		Else
-			Dim sysLcmFile As New ParamFile(SysFolder & "Client.lcm")
+			Dim sysLcmFile As New ParamFile(SysFolder & M_ClientLcm)
 			Dim sysCaption As String = sysLcmFile.GetParam("caption")
 			If Not sysLcmFile.FileExist OrElse sysCaption <> SystemName Then
 				Dim formDlg As New frmDialog
@@ -484,13 +484,13 @@ Public Class frmDownLoader
 		End If
 		newFolder = GetFolderPath(__ManagerSettings.BasePath) & newFolder.Replace("/", "") & "\"
 		If Directory.Exists(newFolder) Then
-			If File.Exists(newFolder & "Client.lcm") Then
+			If File.Exists(newFolder & M_ClientLcm) Then
 				Return ""
 			End If
 		End If
 
 		If MessageBox.Show("新システムが準備されています。登録しますか？", _
-		 "LLL/.net クライアントマネージャ", MessageBoxButtons.YesNo) = DialogResult.No Then
+		 M_ProgramName, MessageBoxButtons.YesNo) = DialogResult.No Then
 
 			Return ""
 		End If
@@ -501,9 +501,9 @@ Public Class frmDownLoader
 		dl.SysNC = SysNC
 		dl.ShowDialog(Me)
 		If dl.AbortMsg = "" Then
-			MessageBox.Show("新システムの登録を完了しました。", "LLL/.net クライアントマネージャ")
+			MessageBox.Show("新システムの登録を完了しました。", M_ProgramName)
 		Else
-			MessageBox.Show("新システムの登録に失敗しました。", "LLL/.net クライアントマネージャ")
+			MessageBox.Show("新システムの登録に失敗しました。", M_ProgramName)
 		End If
 
 		Return ""
@@ -622,7 +622,7 @@ Public Class frmDownLoader
 		End If
 		If Not z_IsInFolder(SysFolder, destFile) Then
 			fileItem.SetParam("status", "*invalid*")
-			MessageBox.Show(fileid & vbLf & vbLf & "ファイル名が不正です。", "LLL/.net クライアントマネージャ")
+			MessageBox.Show(fileid & vbLf & vbLf & "ファイル名が不正です。", M_ProgramName)
 			Return "リモートファイルエラー"
 		End If
 
@@ -643,7 +643,7 @@ Public Class frmDownLoader
 			Else
 				status = "*invalid*"
 			End If
-			MessageBox.Show(Url & vbLf & vbLf & retMessage, "LLL/.net クライアントマネージャ")
+			MessageBox.Show(Url & vbLf & vbLf & retMessage, M_ProgramName)
 			AbortMsg = "リモートファイルエラー"
 		ElseIf Not File.Exists(destFile) Then
 			request = True
@@ -760,7 +760,7 @@ Public Class frmDownLoader
 						DownloadCount += 1
 						Exit Do
 					Else
-						If MessageBox.Show(urlFile & vbLf & vbLf & retMessage, "LLL/.net クライアントマネージャ", _
+						If MessageBox.Show(urlFile & vbLf & vbLf & retMessage, M_ProgramName, _
 						 MessageBoxButtons.RetryCancel) = DialogResult.Cancel Then
 							GoTo __ENDERR
 						End If
@@ -847,7 +847,7 @@ __ENDERR:
 					message = "ファイルのインストール中にエラーがありました。" & vbLf & vbLf & _
 					 "実行中のプログラムがあれば終了して下さい。"
 				End If
-			Loop While MessageBox.Show(message, "LLL/.net クライアントマネージャ", MessageBoxButtons.OKCancel) = DialogResult.OK
+			Loop While MessageBox.Show(message, M_ProgramName, MessageBoxButtons.OKCancel) = DialogResult.OK
 		End If
 
 		'ファイル削除
@@ -1097,10 +1097,10 @@ __ENDERR:
 			Dim recieveResult As String = Encoding.UTF8.GetString(buff2, 0, recieveByte)
 			If recieveResult <> "ok" Then
 				MessageBox.Show("ログ送信ができません。サーバーのログディレクトリの確認をして下さい。" & vbLf _
-				 & vbLf & recieveResult, "LLL/.net クライアントマネージャ")
+				 & vbLf & recieveResult, M_ProgramName)
 			End If
 		Catch ex As Exception
-			MessageBox.Show("ログ送信エラー" & vbLf & vbLf & ex.Message, "LLL/.net クライアントマネージャ")
+			MessageBox.Show("ログ送信エラー" & vbLf & vbLf & ex.Message, M_ProgramName)
 		Finally
 			infoStrm.Close()
 			File.Delete(infoPath)
@@ -1118,7 +1118,7 @@ __ENDERR:
 		paramSystem.AddItem(UrlLcmFile.GetItem("System", "System"))
 		paramSystem.AddItem(New ParamItem("connect", "url=" & ConnUrl))
 		paramSystem.AddItem(New ParamItem("folder", "path=" & SysFolder))
-		paramSystem.AddItem(New ParamItem("manager", "caption=LLL/.net クライアントマネージャ|ver=2.01"))
+		paramSystem.AddItem(New ParamItem("manager", "caption=" & M_ProgramName & "|ver=" & M_ClientVersion))
 
 		fItem = New ParamItem("environment", "os=" & Environment.OSVersion.ToString)
 		Try

@@ -48,7 +48,7 @@ Public Class frmMain
             Me.Size = New Size(Me.Width, screenSize.Height - 30)
             Me.Location = New Point(50, 0)
         End If
-        Me.Text = "LLL/.net クライアントマネージャ"
+        Me.Text = M_ProgramName
 
         '画面項目のセット
         z_SetComboUrls()    'コンボボックスの初期化
@@ -189,7 +189,7 @@ Public Class frmMain
         For Each SystemFolder As String In System.IO.Directory.GetDirectories(BasePath)
             SystemFolder = BasePath & System.IO.Path.GetFileName(SystemFolder)
             'クライアント管理ファイル読込
-            ClientManagerFile = New Item.ParamFile(SystemFolder & "\Client.lcm")
+            ClientManagerFile = New Item.ParamFile(SystemFolder & "\" & M_ClientLcm)
             If ClientManagerFile.FileExist = True Then
                 'URLの取得
                 SystemUrl = String.Empty
@@ -295,13 +295,13 @@ Public Class frmMain
         '表示中システム取得
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
         If SelectedSystem Is Nothing Then
-            MessageBox.Show("システムを選択してください。", "LLL/.net クライアントマネージャ")
+            MessageBox.Show("システムを選択してください。", M_ProgramName)
             Exit Sub
         End If
 
         '削除可否の確認
         DeleteAnswer = MessageBox.Show("システムを削除します。よろしいですか？", _
-            "LLL/.net クライアントマネージャ", System.Windows.Forms.MessageBoxButtons.OKCancel)
+            M_ProgramName, System.Windows.Forms.MessageBoxButtons.OKCancel)
         If DeleteAnswer <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         'システムの削除
@@ -319,7 +319,7 @@ Public Class frmMain
         '表示中システム取得
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
         If SelectedSystem Is Nothing Then
-            MessageBox.Show("システムを選択してください。", "LLL/.net クライアントマネージャ")
+            MessageBox.Show("システムを選択してください。", M_ProgramName)
             Exit Sub
         End If
 
@@ -430,7 +430,7 @@ Public Class frmMain
         'システムの選択
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
         If SelectedSystem Is Nothing Then
-            MessageBox.Show("システムを選択してください。", "LLL/.net クライアントマネージャ")
+            MessageBox.Show("システムを選択してください。", M_ProgramName)
             Exit Sub
         End If
 
@@ -449,7 +449,7 @@ Public Class frmMain
         'システムの選択
         SelectedSystem = CType(cboURL.SelectedItem, WebSystem)
         If SelectedSystem Is Nothing Then
-            MessageBox.Show("システムを選択してください。", "LLL/.net クライアントマネージャ")
+            MessageBox.Show("システムを選択してください。", M_ProgramName)
             Exit Sub
         Else
             BasePath = SelectedSystem.SysFolder
@@ -461,11 +461,11 @@ Public Class frmMain
             Try
                 Shell(BasePath & StartProgram, AppWinStyle.NormalFocus)
             Catch ex As Exception
-                MessageBox.Show(ex.Message & vbLf & vbLf & BasePath & StartProgram, "LLL/.net クライアントマネージャ")
+                MessageBox.Show(ex.Message & vbLf & vbLf & BasePath & StartProgram, M_ProgramName)
             End Try
         Else
             '設定がない場合、メッセージ表示
-            MessageBox.Show("開始プログラムの設定がありません。", "LLL/.net クライアントマネージャ")
+            MessageBox.Show("開始プログラムの設定がありません。", M_ProgramName)
         End If
 
     End Sub

@@ -20,7 +20,7 @@ Namespace Gui
 		Private Sub frmVersion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
-			LblVersion.Text = "LLL/.net クライアントマネージャ" & " " & "Ver2.01"
+			LblVersion.Text = M_ProgramName & " Ver" & M_ClientVersion
 
 			Dim strComment As String
 			strComment = _
@@ -60,7 +60,7 @@ Namespace Gui
                         Shell(strTarget)
                     Catch ex As Exception
                         MessageBox.Show("クライアントアップデータの起動に失敗しました。" & vbLf & vbLf & strTarget, _
-                                        "LLL/.net クライアントマネージャ", MessageBoxButtons.OK)
+                                        M_ProgramName, MessageBoxButtons.OK)
                     End Try
                     ' End stops the whole application here, even after the updater failed to start
                     ' and the message was shown.
@@ -69,7 +69,7 @@ Namespace Gui
                 End If
             Else
                 MessageBox.Show("アップデートはありません。", _
-                                "LLL/.net クライアントマネージャ", MessageBoxButtons.OK)
+                                M_ProgramName, MessageBoxButtons.OK)
             End If
             frm.Dispose()
         End Sub
