@@ -2,6 +2,7 @@ Module modMain
   Public Const M_ProgramName As String = "LLL/.net クライアントマネージャ"
   Public Const M_ClientVersion As String = "2.01"
   Public Const M_ClientLcm As String = "Client.lcm"
+  Public Const M_CredentialKey As String = "CREDENTIAL_KEY"
   Public M_StartLcmFile As LClientManager.Item.ParamFile
 
   Public Sub Main()
@@ -141,7 +142,7 @@ Module modMain
     If Not useridItem Is Nothing Then
       If useridItem.Params <> String.Empty Then
         Try
-          Dim crypto As New Util.CryptoRij("CREDENTIAL_KEY")
+          Dim crypto As New Util.CryptoRij(M_CredentialKey)
           Dim userids() As String = crypto.Decrypt(useridItem.Params).Split("/"c)
           If userids.Length = 1 Then
             _SysNC = New System.Net.NetworkCredential(userids(0), "")

@@ -317,7 +317,7 @@ Public Class frmDownLoader
 				If SysNC.Domain <> "" Then
 					credWord &= "/" & SysNC.Domain
 				End If
-				Dim ri As New CryptoRij("CREDENTIAL_KEY")
+				Dim ri As New CryptoRij(M_CredentialKey)
 				Dim strEnc As String = ri.Encrypt(credWord)
 				paramItem = lcmFile.GetItem("System", "Credential")
 				If paramItem Is Nothing Then
